@@ -22,7 +22,7 @@ Public Class HexagonLicenseModule
             Dim lmsPresent As Boolean? = Nothing
             Dim donglePresent As Boolean? = Nothing
 
-            ReadOk = HexagonLicensingHelper.GetLicenseFromModuleNumber(_modulNummer, _serverName, _licenseReaderApp, lmsPresent, donglePresent, _enumReadOrder)
+            ReadOk = HexagonLicensingHelper.GetLicenseForModuleNumber(_modulNummer, _serverName, _licenseReaderApp, lmsPresent, donglePresent, _enumReadOrder)
 
             If ReadOk Then
                 IsPresentOnLMS = lmsPresent
