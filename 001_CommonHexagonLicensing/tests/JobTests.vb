@@ -1,6 +1,6 @@
 ' One test for each job of shared/SCOPE.md, through the library as the example joins it. The
 ' library reports its errors through MessageBox, which the stand-in writes to standard error, so
-' each test also asserts that no message box was shown.
+' each in-process call to the library is also asserted to show no message box.
 
 Public Class JobTests
 
