@@ -1,6 +1,6 @@
 ' Starts the library as a caller does:
 '   Example.exe moduleNumber serverNames LMS|DONGLE [licenseReaderApp]
-' and prints one line for each of its jobs.
+' and prints one line for each of its public operations.
 
 Module Example
 

@@ -1,4 +1,4 @@
-' The rules the jobs rest on: the three-valued licence flags and their change events, and how
+' The rules the library rests on: the three-valued licence flags and their change events, and how
 ' LicenseOptionHelper reads a missing option or an object that lacks a property.
 
 Imports System.ComponentModel

@@ -1,18 +1,18 @@
-' One test for each job of shared/SCOPE.md, through the library as the example joins it. The
+' One test for each public operation of the library, called as the example calls it. The
 ' library reports its errors through MessageBox, which the stand-in writes to standard error, so
 ' each in-process call to the library is also asserted to show no message box.
 
-Public Class JobTests
+Public Class LibraryTests
 
     Private Const ModuleNumber As Integer = 5
     Private Const ModuleParam As Integer = 0
 
-    Private Shared Function MessageBoxesDuring(job As Action) As String
+    Private Shared Function MessageBoxesDuring(action As Action) As String
         Dim errors As New StringWriter()
         Dim standardError As TextWriter = Console.Error
         Console.SetError(errors)
         Try
-            job()
+            action()
         Finally
             Console.SetError(standardError)
         End Try
@@ -23,7 +23,7 @@ Public Class JobTests
     <InlineData("LMS", "ORDER=LMS", "ORDER=DONGLE")>
     <InlineData("DONGLE", "ORDER=DONGLE", "ORDER=LMS")>
     Public Sub LicenseModule_AsksTheReaderInTheGivenOrder(readOrder As String, first As String, second As String)
-        Dim folder As String = Path.GetDirectoryName(GetType(JobTests).Assembly.Location)
+        Dim folder As String = Path.GetDirectoryName(GetType(LibraryTests).Assembly.Location)
         Dim info As New ProcessStartInfo("mono", $"""{Path.Combine(folder, "Example.exe")}"" {ModuleNumber} srv1 {readOrder}") With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
